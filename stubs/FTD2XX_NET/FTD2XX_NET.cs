@@ -217,6 +217,8 @@ namespace FTD2XX_NET
         public readonly string Model;
         public readonly string Serial;
         public bool InBootloader;
+        /// <summary>How often the camera has left its bootloader ("X").</summary>
+        public int Restarts;
         public readonly byte[] Eeprom = new byte[0x400];
         public readonly List<ulong> Features = new List<ulong>();
         /// <summary>The sum of the code bytes (upper address 0) received since the last end of file.</summary>
@@ -269,6 +271,7 @@ namespace FTD2XX_NET
                     return 1;
                 case (byte)'X':
                     InBootloader = false;
+                    Restarts++;
                     return 1;
                 case (byte)'V':
                     if (Model.StartsWith("6")) port.Answer(ascii("FP-1.07"));
