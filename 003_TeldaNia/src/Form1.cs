@@ -46,6 +46,7 @@ namespace TeldaNia
         private void RefreshButton_Click(object sender, EventArgs e)
         {
             listCameras();
+            updateUI();
         }
 
         void listCameras()
@@ -66,8 +67,8 @@ namespace TeldaNia
                 // object[] by array covariance.
                 SelectCameraCB.Items.AddRange((object[])Cameras);
                 // This raises SelectedIndexChanged before noCameras changes below, so updateUI
-                // runs with the old flag. On startup, the later updateUI call in Form1_Load is
-                // what fills the fields.
+                // runs with the old flag. The updateUI call after listCameras, in Form1_Load and
+                // in Refresh, is what fills the fields.
                 SelectCameraCB.SelectedIndex = 0;
                 noCameras = false;
             }

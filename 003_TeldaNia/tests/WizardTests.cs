@@ -48,6 +48,12 @@ namespace TeldaNia
                 Environment.SetEnvironmentVariable("FTD2XX_SIM_CAMERAS", "683:" + w.Serial600);
                 Wizard.Click(start, "RefreshButton");
                 Assert.Equal(1, list.Items.Count);
+                Assert.Equal(w.Serial600, Wizard.Get<TextBox>(start, "SerialTB").Text);
+                Environment.SetEnvironmentVariable("FTD2XX_SIM_CAMERAS", "");
+                Wizard.Click(start, "RefreshButton");
+                Assert.Equal("No Cameras", list.Text);
+                Assert.Equal("", Wizard.Get<TextBox>(start, "SerialTB").Text);
+                Assert.False(Wizard.Get<Button>(start, "AdvancedCFGButton").Enabled);
                 string log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "DORVILIA Camera Updater Log.txt");
                 Assert.True(File.Exists(log));
             }
