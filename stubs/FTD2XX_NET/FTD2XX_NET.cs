@@ -221,7 +221,7 @@ namespace FTD2XX_NET
         public int Restarts;
         public readonly byte[] Eeprom = new byte[0x400];
         public readonly List<ulong> Features = new List<ulong>();
-        /// <summary>The sum of the code bytes (upper address 0) received since the last end of file.</summary>
+        /// <summary>The sum of the code bytes (upper address 0) of the last load that ended in K.</summary>
         public uint CodeChecksum;
         internal readonly List<SimulatedDevice> Devices = new List<SimulatedDevice>();
         private SimulatedDevice port;
