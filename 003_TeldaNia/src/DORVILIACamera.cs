@@ -566,12 +566,12 @@ namespace TeldaNia
                 if (combiner.ToString().Length != 0) 
                     send(combiner.ToString());
                 string response;
-                // Reads one character at a time until 'K' or 'N' arrives. A read error, including
-                // a timeout status, throws and reports Failed.
+                // Reads one character at a time until 'K' or 'N' arrives. A read error, or a read
+                // whose timeout ran out with no byte, throws and reports Failed.
                 do
                 {
                     ftStatus = ftdi.Read(out response, 1, ref read);
-                    if (ftStatus != FTDI.FT_STATUS.FT_OK)
+                    if (ftStatus != FTDI.FT_STATUS.FT_OK || read == 0)
                         throw new Exception();
                     if (response.Contains("K"))
                         LoadProgress(this, new LoadProgressArgs(100, LoadProgressArgs.LoadStatusEnum.Completed));
@@ -713,7 +713,7 @@ namespace TeldaNia
                 do
                 {
                     ftStatus = ftdi.Read(out response, 1, ref read);
-                    if (ftStatus != FTDI.FT_STATUS.FT_OK)
+                    if (ftStatus != FTDI.FT_STATUS.FT_OK || read == 0)
                         throw new Exception();
 
                     if (response.Contains("K"))

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Threading.Tasks;
 using FTD2XX_NET;
 using Xunit;
 using Status = TeldaNia.LoadProgressArgs.LoadStatusEnum;
@@ -120,6 +121,26 @@ namespace TeldaNia
                 "Update Completed Without Errors", "Update Failed", "" },
                 new[] { Status.Unknown, Status.NoCamera, Status.Started, Status.Loading, Status.Completed, Status.Failed, (Status)9 }
                     .Select(s => new LoadProgressArgs(0, s).ToString()));
+        }
+
+        [Fact]
+        public void LoadsThatTheCameraNeverAnswersFail()
+        {
+            Attach("583");
+            DORVILIACamera cam = DORVILIACamera.ListCameras().Single();
+            List<Status> seen = new List<Status>();
+            cam.LoadProgress += (s, a) => seen.Add(a.LoadStatus);
+            IntelHexFile notFirmware = IntelHexFile.FromString("not a firmware file\n");
+            Task<bool> firmware = Task.Run(() => cam.LoadFirmware(ref notFirmware));
+            Assert.True(firmware.Wait(TimeSpan.FromMinutes(1)));
+            Assert.False(firmware.Result);
+            Assert.Equal(Status.Failed, seen.Last());
+
+            seen.Clear();
+            Task<bool> eeprom = Task.Run(() => cam.LoadEEPROM(ref notFirmware));
+            Assert.True(eeprom.Wait(TimeSpan.FromMinutes(1)));
+            Assert.False(eeprom.Result);
+            Assert.Equal(Status.Failed, seen.Last());
         }
 
         [Fact]
