@@ -131,16 +131,14 @@ namespace TeldaNia
             List<Status> seen = new List<Status>();
             cam.LoadProgress += (s, a) => seen.Add(a.LoadStatus);
             IntelHexFile notFirmware = IntelHexFile.FromString("not a firmware file\n");
-            Task<bool> firmware = Task.Run(() => cam.LoadFirmware(ref notFirmware));
-            Assert.True(firmware.Wait(TimeSpan.FromMinutes(1)));
-            Assert.False(firmware.Result);
-            Assert.Equal(Status.Failed, seen.Last());
-
-            seen.Clear();
-            Task<bool> eeprom = Task.Run(() => cam.LoadEEPROM(ref notFirmware));
-            Assert.True(eeprom.Wait(TimeSpan.FromMinutes(1)));
-            Assert.False(eeprom.Result);
-            Assert.Equal(Status.Failed, seen.Last());
+            foreach (Func<bool> load in new Func<bool>[] { () => cam.LoadFirmware(ref notFirmware), () => cam.LoadEEPROM(ref notFirmware) })
+            {
+                seen.Clear();
+                Task<bool> loading = Task.Run(load);
+                Assert.True(loading.Wait(TimeSpan.FromMinutes(1)));
+                Assert.False(loading.Result);
+                Assert.Equal(Status.Failed, seen.Last());
+            }
         }
 
         [Fact]
