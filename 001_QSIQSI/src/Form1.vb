@@ -230,6 +230,10 @@ Partial Public Class Form1
             W0 = 65535
         End If
         Rng = W0 - B0
+        ' A uniform frame has no spread; a range of 1 keeps Scale finite and shows it black.
+        If (Rng = 0) Then
+            Rng = 1
+        End If
         ' Worked example: Mean 1000 and StdDev 100 give B0 700, W0 1300, Rng 600 and Scale about
         ' 109.2, so a pixel of 1000 maps to about 32768 on the 16-bit scale and 128 after the step
         ' to 0..255 below.
@@ -274,6 +278,8 @@ Partial Public Class Form1
         ' One copy fills the whole locked bitmap, which relies on the unpadded stride noted above.
         System.Runtime.InteropServices.Marshal.Copy(RGB_Values, 0, ptr, Bytes)
         bmp.UnlockBits(BmpDat)
+        ' The image shown before is released as this one replaces it.
+        If pictureBox1.Image IsNot Nothing Then pictureBox1.Image.Dispose()
         pictureBox1.Image = bmp
         ' This repaints at once rather than waiting for the next paint message.
         pictureBox1.Update()
@@ -295,13 +301,17 @@ Partial Public Class Form1
 
             cam.StartExposure(Convert.ToDouble(exposureUpDown.Value), CBool(IIf(openShutterTextBox.CheckState = CheckState.Checked, True, False)))
 
-            ' This waits on the UI thread, polling every 100 ms; until the image is ready, timer
-            ' ticks and clicks are not handled.
-            While cam.ImageReady = False
+            ' This waits on the UI thread, polling every 100 ms; until the image is ready or the
+            ' camera reports an error, timer ticks and clicks are not handled.
+            While cam.ImageReady = False AndAlso cam.CameraState <> CameraStateEnum.CameraError
                 System.Threading.Thread.Sleep(100)
             End While
 
-            showImage()
+            If cam.ImageReady Then
+                showImage()
+            Else
+                MessageBox.Show("Exposure failed", "Exposure", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
 
             exposeButton.Enabled = True
 

@@ -58,6 +58,11 @@ Public Class Form1Tests
             ' Stars lie far above mean + 3 deviations and so show white; the bias shows grey.
             Assert.Equal(255, bmp.GetPixel(7, 11).R)
             Assert.InRange(bmp.GetPixel(0, 0).R, 1, 254)
+
+            ' A long light frame saturates every pixel: a uniform frame, which shows black.
+            cam.StartExposure(400, True)
+            GetType(Form1).GetMethod("showImage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
+            Assert.Equal(0, New Bitmap(f.pictureBox1.Image).GetPixel(7, 11).R)
         End Using
     End Sub
 
