@@ -318,6 +318,8 @@ namespace QSI
 
 
 
+            // The image shown before is released as this one replaces it.
+            if (pictureBox1.Image != null) pictureBox1.Image.Dispose();
             pictureBox1.Image = bmp;
             pictureBox1.Update();
         }
