@@ -313,12 +313,12 @@ namespace TeldaNia
 
             char[] spliter = "-".ToCharArray();
             // Model "632-XYZ" gives "632". The trailing non-digits after the last digit are then
-            // cut off, so "6120A" matches "6120".
+            // cut off, so "6120A" matches "6120". A blank model stays "" and takes the default.
             string modelNumber = model.Split(spliter)[0];
             int found = modelNumber.LastIndexOfAny("0123456789".ToCharArray());
             if (found < 0)
                 found = 0;
-            switch (modelNumber.Substring(0,found + 1))
+            switch (modelNumber.Substring(0, Math.Min(found + 1, modelNumber.Length)))
 		    {
 		        case "503":
 		            modelSkip = 14;
@@ -916,7 +916,8 @@ namespace TeldaNia
                     throw new Exception();
 
                 ftStatus = ftdi.Read(buffer, EEPROMSIZE*3+2, ref read);
-                if (ftStatus != FTDI.FT_STATUS.FT_OK)
+                // A short reply is not parsed, so it cannot overwrite part of the last good copy.
+                if (ftStatus != FTDI.FT_STATUS.FT_OK || read < EEPROMSIZE*3)
                     throw new Exception();
                 eepromText = System.Text.Encoding.ASCII.GetString(buffer, 0, EEPROMSIZE*3);
 

@@ -266,9 +266,9 @@ namespace TeldaNia
 
             //* Shut down the clock.  First set .3=0 then shut off clock
             NumBytesToSend = 0;
-            // This value differs from the 0x08 used in Open and AssertReload only in 0x10.
+            // Unlike the 0x08 used in Open and AssertReload, this value clears .3 and sets 0x10.
             pOutputBuffer[NumBytesToSend++] = 0x80; //* Set bit mode 
-            pOutputBuffer[NumBytesToSend++] = 0x18; //* Set .3 Low and shut off clock
+            pOutputBuffer[NumBytesToSend++] = 0x10; //* Set .3 Low and shut off clock
             pOutputBuffer[NumBytesToSend++] = 0x1B; //* Initial bit 11011, TDI=1, TMS=1 TCK = 0
             ftStatus = ftdiPort.Write(pOutputBuffer, NumBytesToSend, ref NumBytesSent);
 

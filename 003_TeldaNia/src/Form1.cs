@@ -116,13 +116,15 @@ namespace TeldaNia
                     HWVersionTB.Text = wizData.Cam.HWVersion;
                     wizData.Cam.Close();
                     // The buttons are enabled only once every read has succeeded. On an exception
-                    // they keep their previous state, and some boxes may hold partial data.
+                    // they are disabled, and some boxes may hold partial data.
                     UpdateFWButton.Enabled = true;
                     AdvancedCFGButton.Enabled = true;
                 }
                 catch (Exception)
                 {
                     wizData.Cam.Close();
+                    UpdateFWButton.Enabled = false;
+                    AdvancedCFGButton.Enabled = false;
 
                 }
             }

@@ -4,6 +4,7 @@ namespace TeldaNia
 	using System.Collections.Generic;
 	using System.Diagnostics;
 	using System.IO;
+	using System.Security;
 	using System.Text;
 	using System.Xml;
 
@@ -355,13 +356,12 @@ namespace TeldaNia
 		/// </summary>
 		private string header {
 			get {
-				// Values are inserted without XML escaping, so a '<' or '&' in a field ends up in
-				// the file as is.
-				return ("<Title>" + title + "</Title>\r\n" +
-					"<Version>" + version + "</Version>\r\n" +
+				// Values are XML-escaped, so a '<' or '&' in a field reads back as written.
+				return ("<Title>" + SecurityElement.Escape(title) + "</Title>\r\n" +
+					"<Version>" + SecurityElement.Escape(version) + "</Version>\r\n" +
 					"<Checksum>" + MasterChecksum + "</Checksum>\r\n" +
-					"<TargetModel>" + targetModel + "</TargetModel>\r\n" +
-					"<TargetHWVersion>" + targetHWVersion + "</TargetHWVersion>\r\n");
+					"<TargetModel>" + SecurityElement.Escape(targetModel) + "</TargetModel>\r\n" +
+					"<TargetHWVersion>" + SecurityElement.Escape(targetHWVersion) + "</TargetHWVersion>\r\n");
 			}
 		}
 
@@ -370,14 +370,14 @@ namespace TeldaNia
         /// </summary>
         /// <param name="pathname">The full path name of the file to create.</param>
         public void ToFile(string pathname) {
+			StreamWriter outputStream = null;
 			try {
-				StreamWriter outputStream = new StreamWriter(pathname);
+				outputStream = new StreamWriter(pathname);
 				outputStream.Write("<Firmware>\r\n");
 				outputStream.Write(header);
 				outputStream.Write("<Hex>\r\n");
 				for (int irec = 0; irec < hexRecords.Count; irec++) {
-					// Each record is written through ToString. Types other than Data, EndOfFile
-					// and ExtendedLinearAddress become empty lines.
+					// Each record is written through ToString.
 					outputStream.WriteLine(hexRecords[irec]);
 				}
 				outputStream.Write("</Hex>\r\n");
@@ -385,8 +385,12 @@ namespace TeldaNia
 				outputStream.Close();
 			}
 			catch (Exception) {
-				// All write errors end here. The caller is not told.
+				// A write error is logged and goes on to the caller; the file is closed below.
 				Trace.WriteLine("IntelHexFile.ToFile eception Thrown.");
+				throw;
+			}
+			finally {
+				if (outputStream != null) outputStream.Close();
 			}
         }
 

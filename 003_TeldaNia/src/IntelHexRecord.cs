@@ -224,8 +224,8 @@ namespace TeldaNia
 					hex += String.Format("{0:X2}", lrc);
 					break;
 				default:
-					hex = "";
-					break;
+					// Any other record type is written as read: length, offset, type, data, checksum.
+					goto case RecordType.Data;
 			}
 
             return hex;

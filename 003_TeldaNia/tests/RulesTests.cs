@@ -64,6 +64,7 @@ namespace TeldaNia
             Assert.Equal(hf.MasterChecksum, back.MasterChecksum);
             Assert.NotEqual("0000000000001A2B", back.MasterChecksum);
             Assert.Equal(hf.HexRecords.Select(r => r.ToString()), back.HexRecords.Select(r => r.ToString()));
+            Assert.ThrowsAny<IOException>(() => hf.ToFile(Path.Combine(Path.GetTempPath(), "no such folder", "t11.hex")));
 
             byte[] settings = Enumerable.Range(0, 40).Select(i => (byte)i).ToArray();
             File.WriteAllBytes(path, settings);
@@ -90,6 +91,9 @@ namespace TeldaNia
             Assert.False(new IntelHexRecord(":0400000001020304F3").IsValid);
             Assert.False(new IntelHexRecord(":04000000010203").IsValid);
             Assert.False(new IntelHexRecord("<Hex>").IsValid);
+            IntelHexRecord start = new IntelHexRecord(":0400000500000000F7");
+            Assert.Equal(":0400000500000000F7", start.ToString());
+            Assert.Equal(0xF7, start.CheckSum);
 
             IntelHexRecord address = new IntelHexRecord(":020000040010EA");
             Assert.Equal(0x0010, address.Ulba);

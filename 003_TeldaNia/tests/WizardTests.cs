@@ -54,6 +54,13 @@ namespace TeldaNia
                 Assert.Equal("No Cameras", list.Text);
                 Assert.Equal("", Wizard.Get<TextBox>(start, "SerialTB").Text);
                 Assert.False(Wizard.Get<Button>(start, "AdvancedCFGButton").Enabled);
+                // A camera whose information block and settings memory name no model.
+                string blank = "0080" + w.Serial500.Substring(4);
+                Environment.SetEnvironmentVariable("FTD2XX_SIM_CAMERAS", ":" + blank);
+                Wizard.Click(start, "RefreshButton");
+                Assert.Equal(blank, Wizard.Get<TextBox>(start, "SerialTB").Text);
+                Assert.Equal("", Wizard.Get<TextBox>(start, "ModelTB").Text);
+                Assert.True(Wizard.Get<Button>(start, "AdvancedCFGButton").Enabled);
                 string log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "DORVILIA Camera Updater Log.txt");
                 Assert.True(File.Exists(log));
             }
