@@ -36,7 +36,7 @@ Partial Class Form1
         Me.heatsinkTextBox = New System.Windows.Forms.TextBox()
         Me.exposureUpDown = New System.Windows.Forms.NumericUpDown()
         Me.label4 = New System.Windows.Forms.Label()
-        Me.openShutterTextBox = New System.Windows.Forms.CheckBox()
+        Me.openShutterCheckBox = New System.Windows.Forms.CheckBox()
         Me.groupBox1 = New System.Windows.Forms.GroupBox()
         Me.westButton = New System.Windows.Forms.Button()
         Me.eastButton = New System.Windows.Forms.Button()
@@ -205,15 +205,15 @@ Partial Class Form1
         Me.label4.TabIndex = 14
         Me.label4.Text = "Duration"
         '
-        'openShutterTextBox
+        'openShutterCheckBox
         '
-        Me.openShutterTextBox.AutoSize = True
-        Me.openShutterTextBox.Location = New System.Drawing.Point(99, 50)
-        Me.openShutterTextBox.Name = "openShutterTextBox"
-        Me.openShutterTextBox.Size = New System.Drawing.Size(89, 17)
-        Me.openShutterTextBox.TabIndex = 15
-        Me.openShutterTextBox.Text = "Open Shutter"
-        Me.openShutterTextBox.UseVisualStyleBackColor = True
+        Me.openShutterCheckBox.AutoSize = True
+        Me.openShutterCheckBox.Location = New System.Drawing.Point(99, 50)
+        Me.openShutterCheckBox.Name = "openShutterCheckBox"
+        Me.openShutterCheckBox.Size = New System.Drawing.Size(89, 17)
+        Me.openShutterCheckBox.TabIndex = 15
+        Me.openShutterCheckBox.Text = "Open Shutter"
+        Me.openShutterCheckBox.UseVisualStyleBackColor = True
         '
         'groupBox1
         '
@@ -308,7 +308,7 @@ Partial Class Form1
         '
         Me.groupBox3.Controls.Add(Me.label6)
         Me.groupBox3.Controls.Add(Me.filterWheelComboBox)
-        Me.groupBox3.Controls.Add(Me.openShutterTextBox)
+        Me.groupBox3.Controls.Add(Me.openShutterCheckBox)
         Me.groupBox3.Controls.Add(Me.label4)
         Me.groupBox3.Controls.Add(Me.exposureUpDown)
         Me.groupBox3.Controls.Add(Me.exposeButton)
@@ -459,7 +459,7 @@ Partial Class Form1
     Friend heatsinkTextBox As System.Windows.Forms.TextBox
     Friend exposureUpDown As System.Windows.Forms.NumericUpDown
     Friend label4 As System.Windows.Forms.Label
-    Friend openShutterTextBox As System.Windows.Forms.CheckBox
+    Friend openShutterCheckBox As System.Windows.Forms.CheckBox
     Friend groupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents westButton As System.Windows.Forms.Button
     Friend WithEvents eastButton As System.Windows.Forms.Button

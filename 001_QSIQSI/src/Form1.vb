@@ -21,7 +21,7 @@ Partial Public Class Form1
         ' Start tick events for cooler temperature readout 
         cam = New CCDCameraClass
         tempTimer.Start()
-        openShutterTextBox.CheckState = CheckState.Checked
+        openShutterCheckBox.CheckState = CheckState.Checked
         versionTextBox.Text = cam.DriverInfo
         ccdTempUpDown.Value = 10
         ManualShutterCheckBox.Enabled = False
@@ -299,7 +299,7 @@ Partial Public Class Form1
 
             exposeButton.Enabled = False
 
-            cam.StartExposure(Convert.ToDouble(exposureUpDown.Value), CBool(IIf(openShutterTextBox.CheckState = CheckState.Checked, True, False)))
+            cam.StartExposure(Convert.ToDouble(exposureUpDown.Value), CBool(IIf(openShutterCheckBox.CheckState = CheckState.Checked, True, False)))
 
             ' This waits on the UI thread, polling every 100 ms; until the image is ready or the
             ' camera reports an error, timer ticks and clicks are not handled.

@@ -45,7 +45,7 @@ namespace QSI
             this.heatsinkTextBox = new System.Windows.Forms.TextBox();
             this.exposureUpDown = new System.Windows.Forms.NumericUpDown();
             this.label4 = new System.Windows.Forms.Label();
-            this.openShutterTextBox = new System.Windows.Forms.CheckBox();
+            this.openShutterCheckBox = new System.Windows.Forms.CheckBox();
             this.groupBox1 = new System.Windows.Forms.GroupBox();
             this.westButton = new System.Windows.Forms.Button();
             this.eastButton = new System.Windows.Forms.Button();
@@ -263,15 +263,15 @@ namespace QSI
             this.label4.TabIndex = 14;
             this.label4.Text = "Duration";
             // 
-            // openShutterTextBox
+            // openShutterCheckBox
             // 
-            this.openShutterTextBox.AutoSize = true;
-            this.openShutterTextBox.Location = new System.Drawing.Point(99, 50);
-            this.openShutterTextBox.Name = "openShutterTextBox";
-            this.openShutterTextBox.Size = new System.Drawing.Size(89, 17);
-            this.openShutterTextBox.TabIndex = 15;
-            this.openShutterTextBox.Text = "Open Shutter";
-            this.openShutterTextBox.UseVisualStyleBackColor = true;
+            this.openShutterCheckBox.AutoSize = true;
+            this.openShutterCheckBox.Location = new System.Drawing.Point(99, 50);
+            this.openShutterCheckBox.Name = "openShutterCheckBox";
+            this.openShutterCheckBox.Size = new System.Drawing.Size(89, 17);
+            this.openShutterCheckBox.TabIndex = 15;
+            this.openShutterCheckBox.Text = "Open Shutter";
+            this.openShutterCheckBox.UseVisualStyleBackColor = true;
             // 
             // groupBox1
             // 
@@ -374,7 +374,7 @@ namespace QSI
             // 
             this.groupBox3.Controls.Add(this.label6);
             this.groupBox3.Controls.Add(this.filterWheelComboBox);
-            this.groupBox3.Controls.Add(this.openShutterTextBox);
+            this.groupBox3.Controls.Add(this.openShutterCheckBox);
             this.groupBox3.Controls.Add(this.label4);
             this.groupBox3.Controls.Add(this.exposureUpDown);
             this.groupBox3.Controls.Add(this.exposeButton);
@@ -652,7 +652,7 @@ namespace QSI
         private System.Windows.Forms.TextBox heatsinkTextBox;
         private System.Windows.Forms.NumericUpDown exposureUpDown;
         private System.Windows.Forms.Label label4;
-        private System.Windows.Forms.CheckBox openShutterTextBox;
+        private System.Windows.Forms.CheckBox openShutterCheckBox;
         private System.Windows.Forms.GroupBox groupBox1;
         private System.Windows.Forms.Button westButton;
         private System.Windows.Forms.Button eastButton;

@@ -30,7 +30,7 @@ namespace QSI
             // The timer starts before connecting, and each tick blanks the readouts until the
             // camera reports Connected.
             tempTimer.Start();
-            openShutterTextBox.CheckState = CheckState.Checked;
+            openShutterCheckBox.CheckState = CheckState.Checked;
             versionTextBox.Text = cam.DriverInfo;
             int c = cam.QSIDeviceCount;
             int l = cam.QSISerialNumbers.Length;
@@ -360,7 +360,7 @@ namespace QSI
                     triggerTerminated = false;
                     // The duration is in seconds from the up-down, and the second argument follows
                     // the Open Shutter box.
-                    cam.StartExposure((double)exposureUpDown.Value, (openShutterTextBox.CheckState==CheckState.Checked) ? true : false);
+                    cam.StartExposure((double)exposureUpDown.Value, (openShutterCheckBox.CheckState==CheckState.Checked) ? true : false);
                     // The loop ends only when ImageReady turns true. An abort is noticed
                     // afterwards through triggerTerminated, and that frame is then dropped instead
                     // of shown.
