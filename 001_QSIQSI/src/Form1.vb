@@ -107,7 +107,6 @@ Partial Public Class Form1
                     nameTextBox.Text = cam.Name()
                     serialTextBox.Text = cam.SerialNumber()
                     modelNumberTextBox.Text = cam.ModelNumber()
-                    Dim dr As String = cam.DriverInfo()
           
                     ' Manual shutter fucntion 
                     If cam.HasShutter Then
@@ -184,8 +183,8 @@ Partial Public Class Form1
             Return
         End If
 
-        W = CInt(cam.ImageArray.GetLength(0))
-        H = CInt(cam.ImageArray.GetLength(1))
+        W = cam.ImageArray.GetLength(0)
+        H = cam.ImageArray.GetLength(1)
 
         If W = 0 OrElse H = 0 Then
             MessageBox.Show("Invalid image array - wrong size", "Show Image", MessageBoxButtons.OK, _
@@ -193,11 +192,8 @@ Partial Public Class Form1
             Return
         End If
 
-        Dim pixels(W, H) As Int32
-
-        ' This cast only works when the driver's array really holds Int32 values; the array
-        ' allocated just above is replaced by the camera's array.
-        pixels = CType(cam.ImageArray, Int32(,))
+        ' This cast only works when the driver's array really holds Int32 values.
+        Dim pixels As Int32(,) = CType(cam.ImageArray, Int32(,))
 
         'Set the black and white points to Mean +/- 3 Std
         sum = 0
@@ -269,8 +265,8 @@ Partial Public Class Form1
                 ' value to all three colour bytes gives grey, and alpha 255 makes the pixel
                 ' opaque.
                 RGB_Values(index) = CByte(pixVal)
-                RGB_Values(CInt(index + 1)) = CByte(pixVal)
-                RGB_Values(CInt(index + 2)) = CByte(pixVal)
+                RGB_Values(index + 1) = CByte(pixVal)
+                RGB_Values(index + 2) = CByte(pixVal)
                 RGB_Values(index + 3) = 255
 
             Next
@@ -299,7 +295,7 @@ Partial Public Class Form1
 
             exposeButton.Enabled = False
 
-            cam.StartExposure(Convert.ToDouble(exposureUpDown.Value), CBool(IIf(openShutterCheckBox.CheckState = CheckState.Checked, True, False)))
+            cam.StartExposure(Convert.ToDouble(exposureUpDown.Value), openShutterCheckBox.CheckState = CheckState.Checked)
 
             ' This waits on the UI thread, polling every 100 ms; until the image is ready or the
             ' camera reports an error, timer ticks and clicks are not handled.
@@ -343,7 +339,7 @@ Partial Public Class Form1
     'Change cooler status
     Private Sub coolerOnCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles coolerOnCheckBox.CheckedChanged
         If cam.Connected Then
-            cam.CoolerOn = CBool(IIf(coolerOnCheckBox.CheckState = CheckState.Checked, True, False))
+            cam.CoolerOn = (coolerOnCheckBox.CheckState = CheckState.Checked)
         End If
     End Sub
 
