@@ -104,9 +104,6 @@ namespace QSI
                         nameTextBox.Text = cam.Name;
                         serialTextBox.Text = cam.SerialNumber;
                         modelNumberTextBox.Text = cam.ModelNumber;
-                        bool b = cam.CanStopExposure;
-                        bool e1 = cam.CanAbortExposure;
-                        string s = cam.DriverInfo;
                         if (cam.HasShutter) manualShutterCheckBox.Enabled = true;
                         else manualShutterCheckBox.Enabled = false;
                         if (cam.CanSetCCDTemperature)
@@ -154,7 +151,6 @@ namespace QSI
                             exposureUpDown.Increment = (decimal)cam.MinExposureTime;
                             exposureUpDown.DecimalPlaces = 4;
                         }
-                        double exptime = cam.MaxExposureTime;
                         if (cam.ModelNumber.Substring(0, 3) == "520" || cam.ModelNumber.Substring(0, 3) == "540" || cam.ModelNumber.Substring(0, 3) == "620" || cam.ModelNumber.Substring(0, 3) == "640")
                         {
                             try
@@ -238,7 +234,7 @@ namespace QSI
         {
 
             // Only a two-dimensional image array can be copied into the nx by ny buffer below.
-            if (((Array)(object)cam.ImageArray).Rank != 2)
+            if (((Array)cam.ImageArray).Rank != 2)
             {
                 MessageBox.Show("Invalid image array - wrong rank", "Show Image", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 return;
@@ -246,18 +242,16 @@ namespace QSI
             int nx = cam.NumX;
             int ny = cam.NumY;
             lastExpLabel.Text = cam.LastExposureStartTime;
-            int nPixels = nx * ny;
-            ushort[] pixels = new ushort[nPixels];
             int[,] img = new int[nx, ny];
             // Array.Copy treats both arrays as flat runs in storage order. It copies exactly nx *
             // ny elements, so ImageArray must hold at least that many values of a type convertible
             // to int.
-            System.Array.Copy((Array)(object)(cam.ImageArray), (Array)img, nx * ny);
+            System.Array.Copy((Array)cam.ImageArray, img, nx * ny);
             double mean = 0;
             double minpixel = 0;
             double maxpixel = 0;
             double sum = 0;
-            double variance = 0;
+            double stdDev = 0;
             for (int y = 0; y < ny; y++)
             {
                 for (int x = 0; x < nx; x++) sum += img[x, y];
@@ -265,17 +259,16 @@ namespace QSI
             mean = sum / (nx * ny);
             for (int y = 0; y < ny; y++)
             {
-                for (int x = 0; x < nx; x++) variance += Math.Pow((mean - img[x, y]), 2);
+                for (int x = 0; x < nx; x++) stdDev += Math.Pow((mean - img[x, y]), 2);
             }
-            // Despite its name, this now holds the sample standard deviation: the square root of
-            // the summed squares over (n - 1).
-            variance = Math.Sqrt(variance / ((nx * ny) - 1));
+            // The sample standard deviation: the square root of the summed squares over (n - 1).
+            stdDev = Math.Sqrt(stdDev / ((nx * ny) - 1));
             // The preview stretch keeps mean ± 3 deviations, clamped to 0..65535. Example: mean
-            // 1000 and deviation 100 give 700..1300 and range1 = 65535 / 600 ≈ 109.2. Pixel 1000
+            // 1000 and deviation 100 give 700..1300 and scale = 65535 / 600 ≈ 109.2. Pixel 1000
             // maps to 127, 1300 and above to 255, and 700 and below to 0.
-            minpixel = mean - (variance * 3.0);
+            minpixel = mean - (stdDev * 3.0);
             if (minpixel < 0) minpixel = 0;
-            maxpixel = mean + (variance * 3.0);
+            maxpixel = mean + (stdDev * 3.0);
             if (maxpixel > 65535) maxpixel = 65535;
             double range = maxpixel - minpixel;
             bmp = new Bitmap(nx, ny, PixelFormat.Format32bppArgb);
@@ -288,14 +281,14 @@ namespace QSI
             byte b;
             int i;
             double v1;
-            double range1 = 65535.0 / (double)range;
+            double scale = 65535.0 / range;
             for (int y = 0; y < ny; y++)
             {
                 for (int x = 0; x < nx; x++)
 
                 {
-                    v1 = (double)(img[x, y]);
-                    v1 = (v1 - minpixel) * range1;
+                    v1 = img[x, y];
+                    v1 = (v1 - minpixel) * scale;
                     if (v1 < 0) v1 = 0;
                     v1 = v1 * 255.0 / 65535.0;
                     if (v1 > 255) v1 = 255;
@@ -360,7 +353,7 @@ namespace QSI
                     triggerTerminated = false;
                     // The duration is in seconds from the up-down, and the second argument follows
                     // the Open Shutter box.
-                    cam.StartExposure((double)exposureUpDown.Value, (openShutterCheckBox.CheckState==CheckState.Checked) ? true : false);
+                    cam.StartExposure((double)exposureUpDown.Value, openShutterCheckBox.CheckState == CheckState.Checked);
                     // The loop ends only when ImageReady turns true. An abort is noticed
                     // afterwards through triggerTerminated, and that frame is then dropped instead
                     // of shown.
@@ -418,7 +411,7 @@ namespace QSI
 
         private void coolerOnCheckBox_CheckedChanged(object sender, EventArgs e)
         {
-            if (cam.Connected) cam.CoolerOn = (coolerOnCheckBox.CheckState == CheckState.Checked)?true:false;
+            if (cam.Connected) cam.CoolerOn = coolerOnCheckBox.CheckState == CheckState.Checked;
         }
 
         private void ccdTempUpDown_ValueChanged(object sender, EventArgs e)
