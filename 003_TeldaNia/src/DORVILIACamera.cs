@@ -401,7 +401,6 @@ namespace TeldaNia
 		    bFilterEnabled = (EEPROM[EEPROMFilterEnabled] == 0xFF);
             bAutoZeroEnabled = (EEPROM[EEPROMAutoZeroEnabled] == 0xFF);
 
-		    ushort tstOS = GetEEPROMWord(EEPROM, EEPROMOverscanLight);
 		    // Overscan counts as on only when the stored light word equals the overscan light
 		    // value computed for this model. Any other value reads as off.
 		    bOverScanEnabled = (GetEEPROMWord(EEPROM, EEPROMOverscanLight) == usOSLight);
@@ -639,9 +638,9 @@ namespace TeldaNia
             {
                 Trace.WriteLine(name); //names are file name preceeded by TeldaNia.
             }
-            string m_filename = "TeldaNia.00601260_EepromDump.bin";
-            Stream m_stream = a.GetManifestResourceStream(m_filename);
-            if (m_stream == null)
+            string filename = "TeldaNia.00601260_EepromDump.bin";
+            Stream stream = a.GetManifestResourceStream(filename);
+            if (stream == null)
             {
                 Trace.WriteLine("No Camera specific resource file found.");
                 return false;
@@ -649,8 +648,8 @@ namespace TeldaNia
 
             // Reads the whole resource in a single Read call and replaces the eeprom buffer with
             // it, so the buffer length becomes the resource length.
-            buffer = new byte[m_stream.Length];
-            m_stream.Read(buffer, 0, (int)m_stream.Length);
+            buffer = new byte[stream.Length];
+            stream.Read(buffer, 0, (int)stream.Length);
             eeprom = buffer;
             return true;
         }
@@ -749,7 +748,7 @@ namespace TeldaNia
 		#endregion
 
 		#region Properties
-		public string BooloaderVersion
+		public string BootloaderVersion
 		{
 			get
 			{
@@ -872,9 +871,9 @@ namespace TeldaNia
         void ICameraEeprom.EepromWrite(ushort address, byte value)
         {
             List<byte> dataBytes = new List<byte> { value };
-            IntelHexRecord linest = IntelHexRecord.NewExtLinearAddressRecord(0x00f0);
+            IntelHexRecord addressRecord = IntelHexRecord.NewExtLinearAddressRecord(0x00f0);
             IntelHexRecord ihr = IntelHexRecord.NewDataRecord(address, dataBytes);
-            send(linest.ToString() + "\n");
+            send(addressRecord.ToString() + "\n");
             send(ihr.ToString() + "\n");
             readEEPROM();
         }
@@ -939,18 +938,18 @@ namespace TeldaNia
 		{
 			try
 			{
-				IntelHexRecord linest = IntelHexRecord.NewExtLinearAddressRecord(0x00f0);
-				IntelHexRecord ihr;
+				IntelHexRecord addressRecord = IntelHexRecord.NewExtLinearAddressRecord(0x00f0);
+				IntelHexRecord shutterRecord;
 
 				List<byte> dataBytes = new List<byte>(1);
 				dataBytes.Add((byte)(bShutterEn ? 0xff : 0x00));
-				ihr = IntelHexRecord.NewDataRecord((UInt16)EEPROMShutterEnabled, dataBytes);
+				shutterRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMShutterEnabled, dataBytes);
 				dataBytes = new List<byte>(1);
 				dataBytes.Add((byte)(bFilterEn ? 0xff : 0x00));
-				IntelHexRecord lest = IntelHexRecord.NewDataRecord((UInt16)EEPROMFilterEnabled, dataBytes);
+				IntelHexRecord filterRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMFilterEnabled, dataBytes);
 				dataBytes = new List<byte>(1);
                 dataBytes.Add((byte)(bAutoZero ? 0xff : 0x00));
-                IntelHexRecord lest1 = IntelHexRecord.NewDataRecord((UInt16)EEPROMAutoZeroEnabled, dataBytes);
+                IntelHexRecord autoZeroRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMAutoZeroEnabled, dataBytes);
 
 				// Six bytes at 0x57, each word little-endian: total, skip, then light. The light
 				// word therefore lands at 0x5B, where Open() checks it.
@@ -974,12 +973,12 @@ namespace TeldaNia
 					dataBytes.Add((byte)((usLight >> 8)));
 				}
 
-				IntelHexRecord lest2 = IntelHexRecord.NewDataRecord((UInt16)EEPROMOverscan, dataBytes);
-                send(linest.ToString() + "\n");
-				send(ihr.ToString() + "\n");
-				send(lest.ToString() + "\n");
-				send(lest2.ToString() + "\n");
-                send(lest1.ToString() + "\n");
+				IntelHexRecord overscanRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMOverscan, dataBytes);
+                send(addressRecord.ToString() + "\n");
+				send(shutterRecord.ToString() + "\n");
+				send(filterRecord.ToString() + "\n");
+				send(overscanRecord.ToString() + "\n");
+                send(autoZeroRecord.ToString() + "\n");
 
                 readEEPROM();
 

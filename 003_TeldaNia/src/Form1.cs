@@ -16,12 +16,12 @@ namespace TeldaNia
         /// </summary>
         bool noCameras = true;
 
-        public Form1(ref WizData wizData1)
+        public Form1(ref WizData wizData)
         {
             InitializeComponent();
-            wizData = wizData1;
-            System.Version s = System.Reflection.Assembly.GetEntryAssembly().GetName().Version;
-            VersionLabel.Text = s.ToString();
+            this.wizData = wizData;
+            System.Version version = System.Reflection.Assembly.GetEntryAssembly().GetName().Version;
+            VersionLabel.Text = version.ToString();
         }
 
         private void UpdateFWButton_Click(object sender, EventArgs e)
