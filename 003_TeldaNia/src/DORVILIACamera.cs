@@ -523,7 +523,7 @@ namespace TeldaNia
                 LoadProgress(this, new LoadProgressArgs(10, LoadProgressArgs.LoadStatusEnum.Started));
 
                 // Send the EPSO command
-                IntelHexRecord ihr = IntelHexRecord.NewExtLinearAddressRecord(0x00E0);
+                IntelHexRecord ihr = IntelHexRecord.NewExtLinearAddressRecord(IntelHexFile.CHECKSUMOFFSET);
                 send(ihr.ToString() + "\n");
 
                 // Send the checksum command
@@ -697,7 +697,7 @@ namespace TeldaNia
                     if (hex.Type == IntelHexRecord.RecordType.ExtendedLinearAddress)
                         ulba = hex.Ulba;
                     // Only EEPROM Area
-                    if (ulba == 0x00F0 || hex.Type == IntelHexRecord.RecordType.EndOfFile)
+                    if (ulba == IntelHexFile.EEPROMOFFSET || hex.Type == IntelHexRecord.RecordType.EndOfFile)
                         combiner.Append(hex.ToString() + "\n");
                     i++;
                     // Each forwarded record is written straight away, one write per record.
@@ -871,7 +871,7 @@ namespace TeldaNia
         void ICameraEeprom.EepromWrite(ushort address, byte value)
         {
             List<byte> dataBytes = new List<byte> { value };
-            IntelHexRecord addressRecord = IntelHexRecord.NewExtLinearAddressRecord(0x00f0);
+            IntelHexRecord addressRecord = IntelHexRecord.NewExtLinearAddressRecord(IntelHexFile.EEPROMOFFSET);
             IntelHexRecord ihr = IntelHexRecord.NewDataRecord(address, dataBytes);
             send(addressRecord.ToString() + "\n");
             send(ihr.ToString() + "\n");
@@ -938,7 +938,7 @@ namespace TeldaNia
 		{
 			try
 			{
-				IntelHexRecord addressRecord = IntelHexRecord.NewExtLinearAddressRecord(0x00f0);
+				IntelHexRecord addressRecord = IntelHexRecord.NewExtLinearAddressRecord(IntelHexFile.EEPROMOFFSET);
 				IntelHexRecord shutterRecord;
 
 				List<byte> dataBytes = new List<byte>(1);

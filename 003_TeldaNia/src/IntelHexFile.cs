@@ -20,9 +20,9 @@ namespace TeldaNia
 		/// <summary>Configuration area checksum start address</summary>
 		private const ushort CONFIGOFFSET = 0x0030;
         /// <summary>location of checksum data</summary>
-        private const ushort CHECKSUMOFFSET = 0x00E0;
+        internal const ushort CHECKSUMOFFSET = 0x00E0;
         /// <summary>Location of EEprom data</summary>
-        private const ushort EEPROMOFFSET = 0x00F0;
+        internal const ushort EEPROMOFFSET = 0x00F0;
         /// <summary>A container for the hex record(s)</summary>
        	private List<IntelHexRecord> hexRecords;
         /// <summary>Descriptive title</summary>
