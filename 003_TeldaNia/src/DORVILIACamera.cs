@@ -284,7 +284,7 @@ namespace TeldaNia
 		    {
 			    // Fixed-width 68-character reply: 0-11 bootloader, 12-19 model, 20-27 date, 28-35
 			    // serial, 36-43 HW, 44-51 FW, 52-59 expected and 60-67 calculated checksum in hex.
-			    bootloaderVersion = response.ToString().Substring(0, 12);
+			    bootloaderVersion = response.Substring(0, 12);
 			    manDate = response.Substring(20, 8);
 			    hwSerial = response.Substring(28, 8);
 			    hwVersion = response.Substring(36, 8);
@@ -547,7 +547,7 @@ namespace TeldaNia
 
             try
             {
-                int upperBound = (int)hf.HexRecords.Count;
+                int upperBound = hf.HexRecords.Count;
                 int linesSent = 0;
                 StringBuilder combiner = new StringBuilder();
                 foreach (IntelHexRecord ihr in hf.HexRecords)
@@ -689,7 +689,7 @@ namespace TeldaNia
 			try
 			{
 				int i = 0;
-				int upperBound = (int)hf.HexRecords.Count;
+				int upperBound = hf.HexRecords.Count;
 				StringBuilder combiner = new StringBuilder();
 			    ushort ulba = 0;
 				foreach(IntelHexRecord hex in hf.HexRecords)
@@ -943,13 +943,13 @@ namespace TeldaNia
 
 				List<byte> dataBytes = new List<byte>(1);
 				dataBytes.Add((byte)(bShutterEn ? 0xff : 0x00));
-				shutterRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMShutterEnabled, dataBytes);
+				shutterRecord = IntelHexRecord.NewDataRecord(EEPROMShutterEnabled, dataBytes);
 				dataBytes = new List<byte>(1);
 				dataBytes.Add((byte)(bFilterEn ? 0xff : 0x00));
-				IntelHexRecord filterRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMFilterEnabled, dataBytes);
+				IntelHexRecord filterRecord = IntelHexRecord.NewDataRecord(EEPROMFilterEnabled, dataBytes);
 				dataBytes = new List<byte>(1);
                 dataBytes.Add((byte)(bAutoZero ? 0xff : 0x00));
-                IntelHexRecord autoZeroRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMAutoZeroEnabled, dataBytes);
+                IntelHexRecord autoZeroRecord = IntelHexRecord.NewDataRecord(EEPROMAutoZeroEnabled, dataBytes);
 
 				// Six bytes at 0x57, each word little-endian: total, skip, then light. The light
 				// word therefore lands at 0x5B, where Open() checks it.
@@ -973,7 +973,7 @@ namespace TeldaNia
 					dataBytes.Add((byte)((usLight >> 8)));
 				}
 
-				IntelHexRecord overscanRecord = IntelHexRecord.NewDataRecord((UInt16)EEPROMOverscan, dataBytes);
+				IntelHexRecord overscanRecord = IntelHexRecord.NewDataRecord(EEPROMOverscan, dataBytes);
                 send(addressRecord.ToString() + "\n");
 				send(shutterRecord.ToString() + "\n");
 				send(filterRecord.ToString() + "\n");
@@ -1082,9 +1082,9 @@ namespace TeldaNia
 				    ftStatus = ftdi.SetTimeouts(5000, 5000);
 				    if (ftStatus != FTDI.FT_STATUS.FT_OK) continue;
 				
-				    buff[0] = (byte)0x21;
-				    buff[1] = (byte)0;
-				    buff[2] = (byte)0;
+				    buff[0] = 0x21;
+				    buff[1] = 0;
+				    buff[2] = 0;
 				    // Only two bytes are written. The third zero byte put in the buffer is never
 				    // sent.
 				    ftStatus = ftdi.Write(buff, 2, ref written);
@@ -1094,7 +1094,7 @@ namespace TeldaNia
 				    ftStatus = ftdi.Read(buff, 3, ref read);
 
 				    if (ftStatus != FTDI.FT_STATUS.FT_OK) continue;
-				    if (read == 3 && buff[0] == (byte)0x21) break;
+				    if (read == 3 && buff[0] == 0x21) break;
 			    }
 			    catch (Exception)
 			    {

@@ -53,7 +53,7 @@ namespace TeldaNia
             NumBytesRead = 0;
             // Overrides the field's initial 4. By the formula at the field, divisor 1 gives 6 MHz
             // / ((1+1)*2) = 1.5 MHz.
-            ClockDivisor = (UInt32)1;
+            ClockDivisor = 1;
             ftdiPort = new FTDI();
         }
 
@@ -125,8 +125,8 @@ namespace TeldaNia
             ftStatus |= ftdiPort.SetFlowControl(FTDI.FT_FLOW_CONTROL.FT_FLOW_RTS_CTS, 0, 0);
             // Mode 0 resets the pins before mode 0x02 selects MPSSE, which every later command
             // byte depends on.
-            ftStatus |= ftdiPort.SetBitMode(0, ((byte)0));
-            ftStatus |= ftdiPort.SetBitMode(0, ((byte)0x02));
+            ftStatus |= ftdiPort.SetBitMode(0, 0);
+            ftStatus |= ftdiPort.SetBitMode(0, 0x02);
 
             if (ftStatus != FTDI.FT_STATUS.FT_OK)
             {
@@ -440,7 +440,7 @@ namespace TeldaNia
 
                 // initialize
                 j = plvTdoCaptured.Len;
-                plvTdoCaptured.Val[0] = (byte)0;
+                plvTdoCaptured.Val[0] = 0;
 
                 if (iNumBits != 0)
                 {

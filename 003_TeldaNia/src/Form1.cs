@@ -51,21 +51,19 @@ namespace TeldaNia
 
         void listCameras()
         {
-            Array Cameras;
+            DORVILIACamera[] cameras;
             // initialize camera selection combo box
 
             SelectCameraCB.DisplayMember = "USBSerial";
 
-            Cameras = DORVILIACamera.ListCameras();
+            cameras = DORVILIACamera.ListCameras();
 
 
             SelectCameraCB.Items.Clear();
 
-            if ((Cameras != null) && (Cameras.Length > 0))
+            if ((cameras != null) && (cameras.Length > 0))
             {
-                // The cast needs an array of a reference type. An array of cameras converts to
-                // object[] by array covariance.
-                SelectCameraCB.Items.AddRange((object[])Cameras);
+                SelectCameraCB.Items.AddRange(cameras);
                 // This raises SelectedIndexChanged before noCameras changes below, so updateUI
                 // runs with the old flag. The updateUI call after listCameras, in Form1_Load and
                 // in Refresh, is what fills the fields.
@@ -111,8 +109,8 @@ namespace TeldaNia
                     SerialTB.Text = wizData.Cam.HWSerial;
                     ModelTB.Text = wizData.Cam.DisplayedModel;
                     MFGDateTB.Text = wizData.Cam.ManufactureDate;
-                    FWVersionTB.Text = (wizData.Cam.FWVersion);
-                    FPGAVersionTB.Text = (wizData.Cam.FPGAVersion);
+                    FWVersionTB.Text = wizData.Cam.FWVersion;
+                    FPGAVersionTB.Text = wizData.Cam.FPGAVersion;
                     HWVersionTB.Text = wizData.Cam.HWVersion;
                     wizData.Cam.Close();
                     // The buttons are enabled only once every read has succeeded. On an exception

@@ -258,7 +258,7 @@ namespace TeldaNia
 				}
 			}
 
-			return (long)checkSum;
+			return checkSum;
 		}
 
 		/// <summary>
@@ -483,9 +483,8 @@ namespace TeldaNia
 			// Add data records, each with up to 16 bytes of data
 			try
 			{
-				byte[] eebuf = eeData;
-				int bytesLeft = eebuf.Length;
-				List<byte> tmpList = new List<byte>(eebuf);
+				int bytesLeft = eeData.Length;
+				List<byte> tmpList = new List<byte>(eeData);
 				ushort addr = 0;
 				while (bytesLeft > 0)
 				{

@@ -104,7 +104,6 @@ namespace TeldaNia
             plvResVal = plvVal1;
 
             ushort bOverflow = 0;
-            ushort bResVal;
             ushort bSum;
             int nIdx = plvVal1.Len;
 
@@ -117,8 +116,7 @@ namespace TeldaNia
                 bSum = (ushort)(bOp1 + bOp2 + bOverflow);
 
                 bOverflow = (ushort)((bSum > 255) ? 1 : 0);
-                bResVal = (ushort)bSum;
-                plvResVal.Val[nIdx] = (byte)bResVal;
+                plvResVal.Val[nIdx] = (byte)bSum;
             }
         }
 
